@@ -1,0 +1,74 @@
+Imports System.IO
+Imports Xunit
+
+' Los trabajos del lanzador contra los stand-ins de stubs/ (stubs/servers start antes de las pruebas).
+Public Class LanzadorTest
+    Private Const Stubs As String = "/tmp/zuwerfen-stubs/"
+    Private Const ConProxy As String = "<ConectionData><name><proxy>http://127.0.0.1:8899</proxy>" &
+        "<Credentials_usr>lanzador</Credentials_usr><Credentials_pass>clave</Credentials_pass></name></ConectionData>"
+
+    ' Copia el lanzador a una carpeta propia, lo inicia allí como su usuario y espera que se cierre.
+    Private Function Lanzar(cytelorDir As String, conAplicativo As Boolean, Optional conexion As String = Nothing) As String
+        Dim carpeta As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(carpeta)
+        Dim origen As String = AppDomain.CurrentDomain.BaseDirectory
+        For Each archivo In Directory.GetFiles(origen, "System.*.dll").Concat({Path.Combine(origen, "Zuwerfen.exe"), Path.Combine(origen, "ConectaSEC-Pna.xml")})
+            File.Copy(archivo, Path.Combine(carpeta, Path.GetFileName(archivo)))
+        Next
+        If cytelorDir IsNot Nothing Then File.WriteAllText(Path.Combine(carpeta, "cytelor.dir"), cytelorDir)
+        If conexion IsNot Nothing Then File.WriteAllText(Path.Combine(carpeta, "ConectaSEC-Pna.xml"), conexion)
+        If conAplicativo Then
+            File.Copy(Stubs & "ftp/AplicativoSEC.exe", Path.Combine(carpeta, "AplicativoSEC.exe"))
+            File.SetLastWriteTime(Path.Combine(carpeta, "AplicativoSEC.exe"), New Date(2000, 1, 1))
+        End If
+        Dim inicio As New ProcessStartInfo("mono", "Zuwerfen.exe") With {.WorkingDirectory = carpeta, .UseShellExecute = False}
+        inicio.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p As Process = Process.Start(inicio)
+            Assert.True(p.WaitForExit(60000), "el lanzador no se cerró")
+        End Using
+        Assert.True(File.Exists(Path.Combine(carpeta, "AplicativoSEC.log")), "AplicativoSEC.exe no se inició")
+        Return carpeta
+    End Function
+
+    ' Lo que el servidor de actualizaciones registró mientras corría la acción.
+    Private Function PedidosDurante(accion As Action) As String
+        Dim antes As Integer = File.ReadAllText(Stubs & "update.log").Length
+        accion()
+        Return File.ReadAllText(Stubs & "update.log").Substring(antes)
+    End Function
+
+    <Fact>
+    Public Sub SinAplicativoLoBajaPorFtpLoIniciaYSeCierra()
+        Dim carpeta As String = Lanzar("http://127.0.0.1|8888", False)
+        Assert.Equal(File.ReadAllBytes(Stubs & "ftp/AplicativoSEC.exe"), File.ReadAllBytes(Path.Combine(carpeta, "AplicativoSEC.exe")))
+    End Sub
+
+    <Fact>
+    Public Sub ConAplicativoLoIniciaSinBajarlo()
+        Dim carpeta As String = Lanzar("http://127.0.0.1|8888", True)
+        Assert.Equal(New Date(2000, 1, 1), File.GetLastWriteTime(Path.Combine(carpeta, "AplicativoSEC.exe")))
+    End Sub
+
+    <Fact>
+    Public Sub PreguntaAlSiguienteServidorYSinCytelorDirAlPorDefecto()
+        Assert.Contains("GET /ultimoversion", PedidosDurante(Sub() Lanzar("http://127.0.0.1|1;http://127.0.0.1|8888", True)))
+        Lanzar(Nothing, True)
+    End Sub
+
+    <Fact>
+    Public Sub WRequestDevuelveElCuerpoEnviaElFormularioOElError()
+        Dim f As New FormLaunch() With {.Xml_proxy = "noproxy"}
+        Dim version As String = FileVersionInfo.GetVersionInfo(Stubs & "ftp/AplicativoSEC.exe").FileVersion
+        Assert.Equal("rspmsj" & version, f.WRequest("http://127.0.0.1:8888/ultimoversion", "GET"))
+        Assert.Contains("POST /ultimoversion via= a=1&b=2", PedidosDurante(Sub() f.WRequest("http://127.0.0.1:8888/ultimoversion", "POST", "a=1&b=2")))
+        Dim fallo As String = f.WRequest("http://127.0.0.1:8888/otra", "GET")
+        Assert.StartsWith("Ha ocurrido un error : ", fallo)
+        Assert.Contains("404", fallo)
+    End Sub
+
+    <Fact>
+    Public Sub ConProxyPreguntaAtravesDeElConSuUsuario()
+        Assert.Contains("GET /ultimoversion via=1.", PedidosDurante(Sub() Lanzar("http://cytelor.com.ar|8888", True, ConProxy)))
+        Assert.Contains("GET /ultimoversion via= ", PedidosDurante(Sub() Lanzar("http://cytelor.com.ar|8888", True)))
+    End Sub
+End Class
