@@ -26,6 +26,12 @@ Public Class LanzadorTest
         Using p As Process = Process.Start(inicio)
             Assert.True(p.WaitForExit(60000), "el lanzador no se cerró")
         End Using
+        ' El lanzador se cierra apenas inicia AplicativoSEC.exe, que puede tardar un poco en dejar su línea.
+        Dim espera As Integer = 0
+        Do Until File.Exists(Path.Combine(carpeta, "AplicativoSEC.log")) OrElse espera = 100
+            Threading.Thread.Sleep(200)
+            espera += 1
+        Loop
         Assert.True(File.Exists(Path.Combine(carpeta, "AplicativoSEC.log")), "AplicativoSEC.exe no se inició")
         Return carpeta
     End Function
