@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-
 ' Los trabajos del lanzador contra los stand-ins de stubs/ (stubs/servers start antes de las pruebas).
 Public Class LanzadorTest
     Private Const Stubs As String = "/tmp/zuwerfen-stubs/"

@@ -3,7 +3,6 @@
 ' Escucha en 127.0.0.1, también con el nombre cytelor.com.ar que el proxy pone en Host.
 ' /ultimoversion responde "rspmsj" y la versión de archivo de ese AplicativoSEC.exe; otra ruta, 404.
 ' Escribe una línea por pedido: método, ruta, cabecera Via (la agrega el proxy) y cuerpo.
-Imports System.Net
 
 Module Program
     Sub Main(args As String())
