@@ -85,7 +85,7 @@ Public Class FormLaunch
     End Sub
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
         Timer1.Enabled = False
-        p.StartInfo.FileName = s
+        p.StartInfo.FileName = PathDescargar + "\" + s
         Try
             p.Start()
         Catch
@@ -163,10 +163,10 @@ Public Class FormLaunch
         Try
             FileOpen(1, PathDescargar & "\cytelor.dir", OpenMode.Input, OpenAccess.Read, OpenShare.Shared)
             Dir_Array = Split(LineInput(1), ";")
-            FileClose(1)
         Catch ex As Exception
             Dir_Array = Split("http://updates.example|8888", ";")
         Finally
+            FileClose(1)
         End Try
 
     End Sub
