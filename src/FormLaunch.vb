@@ -40,6 +40,7 @@ Public Class FormLaunch
                     Timer1.Enabled = True
                     Exit Sub
                 End Try
+                If fvi.FileVersion <> Mid(Ultima_Version, 7) Then BajarNuevaVersion()
                 Exit For
             End If
         Next
@@ -79,7 +80,7 @@ Public Class FormLaunch
                 ftpResponse.Close()
             End Using
         Catch ex As Exception
-
+            MsgBox("Ha ocurrido un error : " & ex.Message)
         End Try
 
     End Sub
