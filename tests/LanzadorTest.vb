@@ -87,7 +87,7 @@ Public Class LanzadorTest
     <Fact>
     Public Sub WRequestDevuelveElCuerpoEnviaElFormularioOElError()
         Dim f As New FormLaunch() With {.Xml_proxy = "noproxy"}
-        Dim version As String = FileVersionInfo.GetVersionInfo(Stubs & "ftp/AplicativoSEC.exe").FileVersion
+        Dim version As String = FileVersionInfo.GetVersionInfo(Servido).FileVersion
         Assert.Equal("rspmsj" & version, f.WRequest("http://127.0.0.1:8888/ultimoversion", "GET"))
         Assert.Contains("POST /ultimoversion via= a=1&b=2", PedidosDurante(Sub() f.WRequest("http://127.0.0.1:8888/ultimoversion", "POST", "a=1&b=2")))
         Dim fallo As String = f.WRequest("http://127.0.0.1:8888/otra", "GET")
