@@ -8,7 +8,7 @@ Imports System.Text
 
 Public Class FormLaunch
     Private PathDescargar As String
-    Private s As String = "AplicativoSEC.exe"
+    Private NombreAplicativo As String = "AplicativoSEC.exe"
     Private p As New Process()
     Public Xml_proxy As String
     Public Xml_Credentials_usr As String
@@ -33,7 +33,7 @@ Public Class FormLaunch
             Ultima_Version = WRequest(campos(0) & ":" & campos(1) & "/ultimoversion", "GET")
             If Mid(Ultima_Version, 1, 6) = "rspmsj" Then
                 Try
-                    fvi = FileVersionInfo.GetVersionInfo(PathDescargar + "\" + s)
+                    fvi = FileVersionInfo.GetVersionInfo(PathDescargar + "\" + NombreAplicativo)
                 Catch
                     BajarNuevaVersion()
                     Timer1.Interval = 500
@@ -48,7 +48,7 @@ Public Class FormLaunch
         Timer1.Enabled = True
     End Sub
     Private Sub BajarNuevaVersion()
-        Dim PathFichero As String = PathDescargar + "\" + s
+        Dim PathFichero As String = PathDescargar + "\" + NombreAplicativo
         Dim Nombre As String = "AplicativoSEC.exe"
         Dim uri As String = "ftp://cytelor.com.ar/" & Nombre
         Dim ftpRequest As FtpWebRequest = DirectCast(WebRequest.Create(uri), FtpWebRequest)
@@ -86,7 +86,7 @@ Public Class FormLaunch
     End Sub
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
         Timer1.Enabled = False
-        p.StartInfo.FileName = PathDescargar + "\" + s
+        p.StartInfo.FileName = PathDescargar + "\" + NombreAplicativo
         Try
             p.Start()
         Catch
