@@ -57,7 +57,6 @@ Public Class FormLaunch
         ftpRequest.KeepAlive = False
         ftpRequest.UseBinary = True
         ftpRequest.Method = WebRequestMethods.Ftp.DownloadFile
-        Dim fileSize As Integer
         Try
             Using ftpResponse As FtpWebResponse = DirectCast(ftpRequest.GetResponse(), FtpWebResponse)
                 Using ftpStream As Stream = ftpResponse.GetResponseStream()
@@ -66,9 +65,6 @@ Public Class FormLaunch
                         Dim read As Integer = 0
                         Do
                             read = ftpStream.Read(buffer, 0, buffer.Length)
-                            If read <> 0 Then
-                                fileSize = read
-                            End If
                             fs.Write(buffer, 0, read)
                         Loop While read <> 0
                         ftpStream.Close()
@@ -141,7 +137,6 @@ Public Class FormLaunch
             Dim xmlDoc As New System.Xml.XmlDocument
             xmlDoc.XmlResolver = Nothing
             xmlDoc.Load("ConectaSEC-Pna.xml")
-            Dim xmlnode As XmlNodeList = xmlDoc.SelectNodes("/ConectionData/name")
             Dim node As XmlNode
             Dim root As XmlNode = xmlDoc.DocumentElement
             For Each cnode In root.ChildNodes
