@@ -100,11 +100,13 @@ Public Class FormLaunch
             Dim hwrequest As HttpWebRequest
             Dim hwresponse As HttpWebResponse
             Dim px As New WebProxy(Xml_proxy)
-            If Xml_proxy <> "noproxy" Then : px.Credentials = New NetworkCredential(Xml_Credentials_usr, Xml_Credentials_pass)
+            If Xml_proxy <> "noproxy" Then
+                px.Credentials = New NetworkCredential(Xml_Credentials_usr, Xml_Credentials_pass)
             End If
 
             hwrequest = DirectCast(WebRequest.Create(URL), HttpWebRequest)
-            If Xml_proxy <> "noproxy" Then : hwrequest.Proxy = px
+            If Xml_proxy <> "noproxy" Then
+                hwrequest.Proxy = px
             End If
 
             hwrequest.Accept = "*/*"
